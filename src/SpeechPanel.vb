@@ -233,6 +233,7 @@ Public Partial Class SpeechPanel
         With btn
             .SpeechItem = si
             .Text = text
+            .Value = value
         End With
         ' Dictionary.Add throws ArgumentException if two buttons on one level, constant buttons
         ' included, share a text ignoring case.
