@@ -200,8 +200,13 @@ Public Partial Class SpeechPanel
     End Sub
 
     Private Sub ClearControls()
+        Dim removed(Me.Controls.Count - 1) As Control
+        Me.Controls.CopyTo(removed, 0)
         Me.Controls.Clear()
         buttonMap.Clear()
+        For Each ctrl As Control In removed
+            ctrl.Dispose()
+        Next
     End Sub
 
     Private Sub CreateSpeechButtons()
@@ -365,8 +370,8 @@ Public Partial Class SpeechPanel
     ''' </summary>
     Public Function GetValueResults() As String
         Dim results As New StringBuilder(8 * valueResult.Count)
-        For Each value As Integer In valueResult
-            results.Append(value.ToString())
+        For Each value As String In valueResult
+            results.Append(value)
             results.Append(",")
         Next
         If results.Length > 0 Then results.Remove(results.Length - 1, 1)

@@ -61,6 +61,15 @@ Public Class SpeechPanelTests
         Assert.Equal("", panel.GetValueResults())
         panel.ReturnToRoot()
         Assert.Equal("Sport,Music,Reading,Cooking,Walking,Save Data", Texts(panel))
+
+        ' Values are handed on as written, numeric or not.
+        Dim file As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(file, "<Activities><Item Text=""Golf"" Value=""07""><Item Text=""Putting"" Value=""7a"" /></Item></Activities>")
+        panel.DataFileName = file
+        IO.File.Delete(file)
+        Find(panel, "Golf").PerformClick()
+        Find(panel, "Putting").PerformClick()
+        Assert.Equal("07,7a", panel.GetValueResults())
     End Sub
 
     <Fact>
