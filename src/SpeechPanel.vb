@@ -20,7 +20,7 @@ Public Partial Class SpeechPanel
 
 #Region "Fields"
     ''' <summary>
-    ''' WithEvents connects SpeechRecognized to voiceThread_TextRecognized. The recognizer is only
+    ''' WithEvents connects SpeechRecognized to recognizer_SpeechRecognized. The recognizer is only
     ''' created in LoadGrammar, so it stays Nothing until a level with children has been shown.
     ''' </summary>
     Private WithEvents recognizer As Recognizer
@@ -171,7 +171,7 @@ Public Partial Class SpeechPanel
 
     End Sub
 
-    Private Sub voiceThread_TextRecognized(ByVal sender As Object, ByVal e As SpeechEventArgs) Handles recognizer.SpeechRecognized
+    Private Sub recognizer_SpeechRecognized(ByVal sender As Object, ByVal e As SpeechEventArgs) Handles recognizer.SpeechRecognized
         ' Keys were stored lower-cased, so the recognized text is lowered the same way. A phrase
         ' with no matching button is ignored.
         If buttonMap.ContainsKey(e.Result.ToLower()) Then
